@@ -1,0 +1,29 @@
+Module modINI
+    Public msIniFileName As String = My.Application.Info.DirectoryPath.ToString & "\Settings.ini"
+
+    ''' <summary>
+    ''' The W aliases with Declare Unicode pass strings as UTF-16, so names and values are not
+    ''' limited to the ANSI code page.
+    ''' </summary>
+    Private Declare Unicode Function WritePrivateProfileString Lib "kernel32" Alias "WritePrivateProfileStringW" (ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpString As String, ByVal lpFileName As String) As Integer
+
+    Private Declare Unicode Function GetPrivateProfileString Lib "kernel32" Alias "GetPrivateProfileStringW" (ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpDefault As String, ByVal lpReturnedString As String, ByVal nSize As Integer, ByVal lpFileName As String) As Integer
+
+    Public Sub WriteIni(ByVal iniFileName As String, ByVal Section As String, ByVal ParamName As String, ByVal ParamVal As String)
+        Dim lParam As Integer
+        lParam = WritePrivateProfileString(Section, ParamName, ParamVal, iniFileName)
+
+    End Sub
+
+    Public Function ReadIni(ByVal IniFileName As String, ByVal Section As String, ByVal ParamName As String, ByVal ParamDefault As String) As String
+        Dim sParam As String
+        Dim ret As Long
+
+        ' Values longer than the 1024-character buffer come back truncated. ret counts the
+        ' characters copied, without the terminating null, so Left$ drops the padding. A missing
+        ' key returns ParamDefault instead.
+        sParam = Space$(1024)
+        ret = GetPrivateProfileString(Section, ParamName, ParamDefault, sParam, Len(sParam), IniFileName)
+        ReadIni = Left$(sParam, ret)
+    End Function
+End Module
