@@ -126,12 +126,11 @@ Public Class Service1
       ResetTime = DateAdd(DateInterval.Minute, ResetTimeMinutes, ResetTime)
       ResetTime = DateAdd(DateInterval.Second, ResetTimeSeconds, ResetTime)
 
-      ' Before today's reset time nothing is done, not even the exited check below.
-      If ResetTime.TimeOfDay < Now.TimeOfDay Then
+      ' The exited check below runs on every tick; the daily restart only after today's reset time.
+      If ResetTime.TimeOfDay < Now.TimeOfDay AndAlso DateDiff(DateInterval.Second, ResetTime, Now) < moProgram.iTimerinterval Then
         ' Restart only on the first tick that falls within one timer interval after the reset
         ' time, so it happens once a day. Example: reset 22:30:00, interval 10 s; a tick at
         ' 22:30:07 restarts (7 < 10), the tick at 22:30:17 does not.
-        If DateDiff(DateInterval.Second, ResetTime, Now) < moProgram.iTimerinterval Then
           myProcess.Kill()
           Wait(5)
           myProcess.Start()
@@ -145,7 +144,6 @@ Public Class Service1
               WriteToErrorLog(msModuleName, "Timer1_Elapsed", "NOT Trying to ReStart: [" + sAutoRestartService + "]", 0)
             End If
           End If
-        End If
       End If
 
     Catch ex As Exception

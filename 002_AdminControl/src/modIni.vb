@@ -9,15 +9,18 @@ Module modINI
 
     Private Declare Unicode Function GetPrivateProfileString Lib "kernel32" Alias "GetPrivateProfileStringW" (ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpDefault As String, ByVal lpReturnedString As String, ByVal nSize As Integer, ByVal lpFileName As String) As Integer
 
-    Public Sub WriteIni(ByVal iniFileName As String, ByVal Section As String, ByVal ParamName As String, ByVal ParamVal As String)
+    ' The file is msIniFileName unless one is given.
+    Public Sub WriteIni(ByVal Section As String, ByVal ParamName As String, ByVal ParamVal As String, Optional ByVal iniFileName As String = "")
         Dim lParam As Integer
+        If iniFileName = "" Then iniFileName = msIniFileName
         lParam = WritePrivateProfileString(Section, ParamName, ParamVal, iniFileName)
 
     End Sub
 
-    Public Function ReadIni(ByVal IniFileName As String, ByVal Section As String, ByVal ParamName As String, ByVal ParamDefault As String) As String
+    Public Function ReadIni(ByVal Section As String, ByVal ParamName As String, ByVal ParamDefault As String, Optional ByVal IniFileName As String = "") As String
         Dim sParam As String
         Dim ret As Long
+        If IniFileName = "" Then IniFileName = msIniFileName
 
         ' Values longer than the 1024-character buffer come back truncated. ret counts the
         ' characters copied, without the terminating null, so Left$ drops the padding. A missing
