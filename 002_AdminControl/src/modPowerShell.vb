@@ -222,8 +222,14 @@ Module modPowerShell
         End Try
     End Sub
 
+    ' Puts double quotes around a path that holds a space, so it stays one argument
+    Public Function DoubleQuoteMyPath(ByVal sPath As String) As String
+        If sPath.Contains(" ") Then Return """" & sPath & """"
+        Return sPath
+    End Function
+
     ' Quote a single command-line argument so it reaches the script as one literal value
-    Private Function QuoteArgument(ByVal sArg As String) As String
+    Public Function QuoteArgument(ByVal sArg As String) As String
         ' Follows Windows argument parsing. Backslashes are literal unless they precede a quote.
         ' Before an embedded quote, n backslashes become 2n+1. Before the closing quote they
         ' become 2n. So a\"b becomes "a\\\"b", dir\ becomes "dir\\", and Nothing becomes "".
