@@ -412,7 +412,7 @@ Public Class frmMain
             iServicesSeconds -= 1
             lblServices.Text = iServicesSeconds
 
-            Dim sl As New RememberSelectListItem(lstServices)
+            Dim sl As New ListViewRemember_class(lstServices)
 
             If iServicesSeconds <= 0 Then      ' Set right below These........
                 TimerServices.Enabled = False
@@ -431,7 +431,7 @@ Public Class frmMain
 
             lblListCountServices.Text = lstServices.Items.Count
 
-            sl.ReSetSelectedRows(lstServices)
+            sl.ReselectOriginal()
 
         Catch ex As Exception
             WriteToErrorLog(msModuleName, "TimerServices_Tick", ex.Message, Erl)
@@ -530,7 +530,7 @@ Public Class frmMain
                 If gbElevated = True Then
                     StartStopService(True, lstServices.SelectedItems(0).SubItems(1).Text)
                 Else
-                    AddServiceToChange(lstServices.SelectedItems(0).SubItems(0).Text, True)
+                    AddServiceToChange(lstServices.SelectedItems(0).SubItems(1).Text, True)
                 End If
             End If
 
@@ -778,8 +778,8 @@ Public Class frmMain
 
             If File.Exists(msTargetForDownloadUpdateFile) = True Then
                 File.Delete(msTargetForDownloadUpdateFile)
-                bDone = True
             End If
+            bDone = True
 
             If bDone = True Then
                 bDone = False

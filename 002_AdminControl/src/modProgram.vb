@@ -94,6 +94,27 @@ Module modProgram
         End Try
         Return sUserName
     End Function
+    ' The owner of the process as DOMAIN\user, the form of My.User.Name; "" when it can't be read
+    ' (a process that has ended, or one whose owner this user may not see).
+    Function GetUsernameFromProcessID(ByVal iProcessID As Integer) As String
+        Dim sUserName As String = ""
+        Try
+            Dim oSearcher As New ManagementObjectSearcher("SELECT * FROM Win32_Process WHERE ProcessId = " & iProcessID)
+            For Each oProcess As ManagementObject In oSearcher.Get()
+                Dim OwnerInfo(1) As String
+                If CInt(oProcess.InvokeMethod("GetOwner", OwnerInfo)) = 0 Then sUserName = OwnerInfo(1) & "\" & OwnerInfo(0)
+            Next
+        Catch ex As Exception
+        End Try
+        Return sUserName
+    End Function
+    Sub Wait(ByVal iSeconds As Integer)
+        Dim dEnd As Date = Now.AddSeconds(iSeconds)
+        Do While Now < dEnd
+            Application.DoEvents()
+            Threading.Thread.Sleep(50)
+        Loop
+    End Sub
     Function LoadProcesList(ByRef MyList As ListView, ByRef ProgressBar As ToolStripProgressBar) As Boolean
         LoadProcesList = False
         Dim iCounter As Integer
@@ -172,8 +193,8 @@ Module modProgram
             Using profileKey As RegistryKey = profileListKey.OpenSubKey(subKeyName)
                 Dim userProfilePath As String = DirectCast(profileKey.GetValue("ProfileImagePath"), String)
                 ' The user name is the last folder of the profile path, so C:\Users\name gives
-                ' "name". A dot in the folder name drops everything after it.
-                Dim userName As String = System.IO.Path.GetFileNameWithoutExtension(userProfilePath)
+                ' "name".
+                Dim userName As String = System.IO.Path.GetFileName(userProfilePath)
                 Dim refCount As Integer = 0
 
                 If profileKey.GetValueNames().Contains("RefCount") Then
