@@ -10,14 +10,9 @@
 #include <strings.h>
 #include <ctype.h>
 
-static char *copy_of(const char *s)
-{
-    return s ? strdup(s) : NULL;
-}
-
 static char *path_of(const char *w)
 {
-    char *s = copy_of(w);
+    char *s = w ? strdup(w) : NULL;
     for (char *p = s; p && *p; p++) if (*p == '\\') *p = '/';
     return s;
 }
@@ -102,10 +97,10 @@ static void free_lines(char **lines, int n)
 
 /* Copies the value of [section] key into the buffer, or the default when the file, section or
  * key is missing; returns the characters copied, without the closing null. */
-int GetPrivateProfileStringW(const char *wsection, const char *wkey, const char *wdefault,
+int GetPrivateProfileStringW(const char *section, const char *key, const char *deflt,
                              char *buffer, int size, const char *wfile)
 {
-    char *section = copy_of(wsection), *key = copy_of(wkey), *file = path_of(wfile);
+    char *file = path_of(wfile);
     char *found = NULL, **lines = NULL;
     int n = (section && key && file) ? read_lines(file, &lines) : -1, inside = 0;
     for (int i = 0; i < n && !found; i++) {
@@ -113,10 +108,9 @@ int GetPrivateProfileStringW(const char *wsection, const char *wkey, const char 
         else if (inside) found = value_of(lines[i], key);
     }
     if (n > 0) free_lines(lines, n);
-    char *value = found ? found : copy_of(wdefault);
     int bytes = 0, chars = 0;
     if (buffer && size > 0) {
-        const char *v = value ? value : "";
+        const char *v = found ? found : deflt ? deflt : "";
         bytes = strlen(v);
         if (bytes > size - 1) bytes = size - 1;
         while (bytes > 0 && ((unsigned char)v[bytes] & 0xC0) == 0x80) bytes--;  /* whole characters only */
@@ -124,16 +118,16 @@ int GetPrivateProfileStringW(const char *wsection, const char *wkey, const char 
         buffer[bytes] = 0;
         for (int i = 0; i < bytes; i++) if (((unsigned char)v[i] & 0xC0) != 0x80) chars++;
     }
-    free(value); free(section); free(key); free(file);
+    free(found); free(file);
     return chars;
 }
 
 /* Sets [section] key=value, adding the key, the section or the file when missing; returns 0 when
  * the file can't be written. */
-int WritePrivateProfileStringW(const char *wsection, const char *wkey, const char *wvalue,
+int WritePrivateProfileStringW(const char *section, const char *key, const char *value,
                                const char *wfile)
 {
-    char *section = copy_of(wsection), *key = copy_of(wkey), *value = copy_of(wvalue), *file = path_of(wfile);
+    char *file = path_of(wfile);
     int ok = 0;
     if (section && key && file) {
         char **lines = NULL;
@@ -164,6 +158,6 @@ int WritePrivateProfileStringW(const char *wsection, const char *wkey, const cha
         }
         if (n > 0) free_lines(lines, n);
     }
-    free(section); free(key); free(value); free(file);
+    free(file);
     return ok;
 }
