@@ -59,37 +59,15 @@ End Class
 Friend Class LoginSession
     Implements ITerminalServicesSession
 
-    Private ReadOnly msUserName, msClientName, msWindowStationName As String
-    Private ReadOnly miSessionId As Integer
+    Public ReadOnly Property UserName As String Implements ITerminalServicesSession.UserName
+    Public ReadOnly Property ClientName As String Implements ITerminalServicesSession.ClientName
+    Public ReadOnly Property SessionId As Integer Implements ITerminalServicesSession.SessionId
+    Public ReadOnly Property WindowStationName As String Implements ITerminalServicesSession.WindowStationName
 
     Sub New(sUserName As String, sClientName As String, iSessionId As Integer, sWindowStationName As String)
-        msUserName = sUserName
-        msClientName = sClientName
-        miSessionId = iSessionId
-        msWindowStationName = sWindowStationName
+        UserName = sUserName
+        ClientName = sClientName
+        SessionId = iSessionId
+        WindowStationName = sWindowStationName
     End Sub
-
-    Public ReadOnly Property UserName As String Implements ITerminalServicesSession.UserName
-        Get
-            Return msUserName
-        End Get
-    End Property
-
-    Public ReadOnly Property ClientName As String Implements ITerminalServicesSession.ClientName
-        Get
-            Return msClientName
-        End Get
-    End Property
-
-    Public ReadOnly Property SessionId As Integer Implements ITerminalServicesSession.SessionId
-        Get
-            Return miSessionId
-        End Get
-    End Property
-
-    Public ReadOnly Property WindowStationName As String Implements ITerminalServicesSession.WindowStationName
-        Get
-            Return msWindowStationName
-        End Get
-    End Property
 End Class

@@ -23,6 +23,12 @@ Public Class MyServiceTests
             OnStop()
         End Sub
 
+        ' Ends the program whatever the test did; OnStop may run twice.
+        Protected Overrides Sub Dispose(disposing As Boolean)
+            OnStop()
+            MyBase.Dispose(disposing)
+        End Sub
+
         Sub Tick()
             GetType(Service1).GetMethod("Timer1_Elapsed", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Me, {Nothing, Nothing})
         End Sub
@@ -59,16 +65,12 @@ Public Class MyServiceTests
     <Fact>
     Sub Start_WritesAResetTimeInTheEveningAndStartsTheProgram()
         Using svc As New TestService
-            Try
-                svc.StartItAndWait(Function() Starts() = 1)
-                Dim sText As String = File.ReadAllText(msIni)
-                Assert.Matches("ResetTimeHour=2[12]\r\n", sText)
-                Assert.Matches("ResetTimeMinutes=[1-5]?[0-9]\r\n", sText)
-                Assert.Matches("ResetTimeSeconds=[1-5]?[0-9]\r\n", sText)
-                Assert.Equal(10000.0, svc.Timer1.Interval)
-            Finally
-                svc.StopIt()
-            End Try
+            svc.StartItAndWait(Function() Starts() = 1)
+            Dim sText As String = File.ReadAllText(msIni)
+            Assert.Matches("ResetTimeHour=2[12]\r\n", sText)
+            Assert.Matches("ResetTimeMinutes=[1-5]?[0-9]\r\n", sText)
+            Assert.Matches("ResetTimeSeconds=[1-5]?[0-9]\r\n", sText)
+            Assert.Equal(10000.0, svc.Timer1.Interval)
         End Using
     End Sub
 
@@ -84,46 +86,38 @@ Public Class MyServiceTests
     <Fact>
     Sub Tick_RestartsTheProgramOnceJustAfterTheResetTime()
         Using svc As New TestService
-            Try
-                svc.StartItAndWait(Function() Starts() = 1)
-                Dim iFirst As Integer = svc.Program.Id
-                SetResetTime(Now.AddMinutes(-1))
-                svc.Tick()
-                Assert.Equal(iFirst, svc.Program.Id)
+            svc.StartItAndWait(Function() Starts() = 1)
+            Dim iFirst As Integer = svc.Program.Id
+            SetResetTime(Now.AddMinutes(-1))
+            svc.Tick()
+            Assert.Equal(iFirst, svc.Program.Id)
 
-                SetResetTime(Now.AddSeconds(-2))
-                svc.Tick()
-                Assert.True(WaitFor(Function() Starts() = 2))
-                Assert.NotEqual(iFirst, svc.Program.Id)
-                Assert.False(svc.Program.HasExited)
-            Finally
-                svc.StopIt()
-            End Try
+            SetResetTime(Now.AddSeconds(-2))
+            svc.Tick()
+            Assert.True(WaitFor(Function() Starts() = 2))
+            Assert.NotEqual(iFirst, svc.Program.Id)
+            Assert.False(svc.Program.HasExited)
         End Using
     End Sub
 
     <Fact>
     Sub Tick_RestartsAnExitedProgramBeforeTheResetTime_UnlessAutoRestartIsNo()
         Using svc As New TestService
-            Try
-                svc.StartItAndWait(Function() Starts() = 1)
-                SetResetTime(Now.AddMinutes(30))
-                svc.Program.Kill()
-                svc.Program.WaitForExit()
-                svc.Tick()
-                Assert.True(WaitFor(Function() Starts() = 2))
-                Assert.False(svc.Program.HasExited)
+            svc.StartItAndWait(Function() Starts() = 1)
+            SetResetTime(Now.AddMinutes(30))
+            svc.Program.Kill()
+            svc.Program.WaitForExit()
+            svc.Tick()
+            Assert.True(WaitFor(Function() Starts() = 2))
+            Assert.False(svc.Program.HasExited)
 
-                modINI.WriteIni("Settings", "AutoRestartService", "No", msIni)
-                svc.Program.Kill()
-                svc.Program.WaitForExit()
-                svc.Tick()
-                Threading.Thread.Sleep(1000)
-                Assert.Equal(2, Starts())
-                Assert.True(svc.Program.HasExited)
-            Finally
-                svc.StopIt()
-            End Try
+            modINI.WriteIni("Settings", "AutoRestartService", "No", msIni)
+            svc.Program.Kill()
+            svc.Program.WaitForExit()
+            svc.Tick()
+            Threading.Thread.Sleep(1000)
+            Assert.Equal(2, Starts())
+            Assert.True(svc.Program.HasExited)
         End Using
     End Sub
 
