@@ -130,8 +130,9 @@ Public Class Service1
       If ResetTime.TimeOfDay < Now.TimeOfDay AndAlso DateDiff(DateInterval.Second, ResetTime, Now) < moProgram.iTimerinterval Then
         ' Restart only on the first tick that falls within one timer interval after the reset
         ' time, so it happens once a day. Example: reset 22:30:00, interval 10 s; a tick at
-        ' 22:30:07 restarts (7 < 10), the tick at 22:30:17 does not.
-          myProcess.Kill()
+        ' 22:30:07 restarts (7 < 10), the tick at 22:30:17 does not. A program that has already
+        ' exited is only started again.
+          If Not myProcess.HasExited Then myProcess.Kill()
           Wait(5)
           myProcess.Start()
         Else
