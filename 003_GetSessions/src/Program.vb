@@ -36,7 +36,7 @@ Module Program
             ' 2,147,483 seconds CInt throws and the function returns False.
             TimeOutInSeconds = TimeOutInSeconds * 1000
             ' Redirecting output requires UseShellExecute to be False.
-            Dim p As Process = Process.Start(New ProcessStartInfo() With {
+            Using p As Process = Process.Start(New ProcessStartInfo() With {
                 .FileName = sProcToRun,
                 .UseShellExecute = False,
                     .Arguments = sArgument,
@@ -49,7 +49,7 @@ Module Program
             sTextReturned = p.StandardOutput.ReadToEnd
             p.WaitForExit(CInt(TimeOutInSeconds))
 
-            p = Nothing
+            End Using
 
             bResult = True
         Catch ex As Exception
