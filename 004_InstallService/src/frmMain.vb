@@ -135,7 +135,7 @@ Public Class frmMain
     ''' </summary>
     Private Sub CheckStatusOfEvbeVioServices()
         Try
-            Dim sc As New ServiceProcess.ServiceController(txtName.Text, My.Computer.Name)
+            Using sc As New ServiceProcess.ServiceController(txtName.Text, My.Computer.Name)
             lblServiceStatus.Text = ReturnServiceName(CType(sc.Status, ServiceProcess.ServiceControllerStatus))
             Select Case CType(sc.Status, ServiceProcess.ServiceControllerStatus)
                 Case ServiceProcess.ServiceControllerStatus.Stopped
@@ -150,6 +150,7 @@ Public Class frmMain
                     lblServiceStatus.BackColor = Color.LightPink
 
             End Select
+            End Using
         Catch ex As Exception
             lblServiceStatus.Text = "Error"
             lblServiceStatus.BackColor = Color.LightPink
