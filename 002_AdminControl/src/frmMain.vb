@@ -481,7 +481,7 @@ Public Class frmMain
                             End If
                         End If
 
-                        LoadListUsers()
+                        GetUsersSessions()
                     End If
                 End If
             End If
@@ -717,7 +717,7 @@ Public Class frmMain
     End Sub
     Private Sub TimerService_Tick(sender As Object, e As EventArgs) Handles TimerService.Tick
 
-        Dim scService As System.ServiceProcess.ServiceController
+        Dim scService As System.ServiceProcess.ServiceController = Nothing
 
         Try
 
@@ -742,6 +742,8 @@ Public Class frmMain
             lblServiceStatus.BackColor = Color.LightCoral
             lblServiceStatus.Text = "Not Installed"
             WriteToErrorLog(msModuleName, "TimerService_Tick", ex.Message, Erl)
+        Finally
+            If scService IsNot Nothing Then scService.Dispose()
         End Try
 
 
@@ -785,7 +787,7 @@ Public Class frmMain
                 bDone = False
                 ' Target does not exist; thus create one
                 Dim wc As New System.Net.WebClient
-                wc.DownloadFile("http://downloads.example/zips/Tools/AdminControl/AdminControl_Install.exe", msTargetForDownloadUpdateFile)
+                wc.DownloadFile("https://downloads.example/zips/Tools/AdminControl/AdminControl_Install.exe", msTargetForDownloadUpdateFile)
                 wc.Dispose()
                 wc = Nothing
                 Wait(1)
@@ -801,6 +803,8 @@ Public Class frmMain
 
         Catch ex As Exception
             WriteToErrorLog(msModuleName, "DownloadAndUpdate", ex.Message, Erl)
+        Finally
+            Me.Cursor = Cursors.Default
         End Try
 
         Return bReturn

@@ -165,9 +165,9 @@ Module modPowerShell
             ' Double quote our path if it contains spaces
             ' Run Powershell in PowerShell interactive window
             Call MakeMyTempFolder()
-            ' MakeMyTempFolder ignores its own errors. If the folder cannot be made,
-            ' WriteTextToFile fails and logs instead.
-            Dim sFile As String = "c:\zaldatia\temp\AllowLAS.ps1"
+            ' The script that runs elevated goes in this user's own temp folder, which other
+            ' users can't write to, not in the shared folder that MakeMyTempFolder makes.
+            Dim sFile As String = Path.Combine(Path.GetTempPath(), "AllowLAS.ps1")
 
             If WriteTextToFile(sText, sFile) Then
                 Dim sArgs As String

@@ -138,7 +138,7 @@ Module modProgram
                 oManagmentObject.InvokeMethod("GetOwner", OwnerInfo)
 
                 Dim sName As String = oManagmentObject("Name").ToString
-                Dim sUserName As String = "User: " & OwnerInfo(1) & "\\" & OwnerInfo(0)
+                Dim sUserName As String = OwnerInfo(1) & "\" & OwnerInfo(0)
                 Dim oListViewItem As New ListViewItem
                 oListViewItem.Text = sName
                 oListViewItem.SubItems.Add(sUserName)
@@ -168,14 +168,14 @@ Module modProgram
             oProcessInfo.CreateNoWindow = True
 
             'Starts the process
-            Dim ExecResult As Process = Process.Start(oProcessInfo)
+            Using ExecResult As Process = Process.Start(oProcessInfo)
             ' Reading all output before waiting keeps the child from blocking on a full output
             ' pipe. ReadToEnd returns only once the child closes its output, so the timeout below
             ' covers only the time after that.
             sTextReturned = ExecResult.StandardOutput.ReadToEnd()
             ExecResult.WaitForExit(CInt(TimeOutInSeconds))
 
-            ExecResult = Nothing
+            End Using
             RunMyProcessAndReturnText = True
         Catch ex As Exception
             WriteToErrorLog(msModuleName, "RunMyProcessAndReturnText", ex.Message, Erl())
@@ -185,7 +185,7 @@ Module modProgram
     End Function
     Function GetActiveUsers() As List(Of String)
         Dim sResult As New List(Of String)
-        Dim profileListKey As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows NT\CurrentVersion\ProfileList")
+        Using profileListKey As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows NT\CurrentVersion\ProfileList")
 
         ' There is no Try here, so a missing ProfileList key fails on Nothing and the exception
         ' reaches the caller.
@@ -209,6 +209,7 @@ Module modProgram
                 End If
             End Using
         Next
+        End Using
         Return sResult
     End Function
 
@@ -280,8 +281,8 @@ Module modProgram
         KillMyProcess = False
         Try
             ' /F forces termination. Shell waits at most 10 seconds and then returns, while
-            ' taskkill may still be running.
-            Shell("taskkill /F /PID " & ProcessID & "", AppWinStyle.Hide, True, 10000)
+            ' taskkill may still be running; True once taskkill has finished in that time.
+            KillMyProcess = (Shell("taskkill /F /PID " & ProcessID & "", AppWinStyle.Hide, True, 10000) = 0)
         Catch ex As Exception
             WriteToErrorLog(msModuleName, "KillMyProcess", ex.Message, Erl())
         End Try

@@ -131,8 +131,11 @@ Public Class InstallServiceTests
         frm.chkLogOnAsUser.Checked = True
         frm.txtUserName.Text = "demo"
         frm.cmdSave.PerformClick()
+        Dim sGrantScript As String = Path.Combine(Path.GetTempPath(), "AllowLAS.ps1")
+        File.Delete(sGrantScript)
 
         frm.cmdInstall.PerformClick()
+        Assert.True(File.Exists(sGrantScript))   ' in this user's own temp folder
         Assert.True(File.Exists(Path.Combine(msFolder, "Demo_Service.exe")))
         Assert.Equal(Path.Combine(msFolder, "Demo_Service.exe"), Record("Demo_Service", "binpath"))
         Assert.Equal("Demo", Record("Demo_Service", "displayname"))
