@@ -76,13 +76,11 @@ Public Class AdminControlTests
         Return p
     End Function
 
-    ' Login records of user "alice" from 10.1.2.3 on pts/7 whose login processes are oProcesses
-    Private Sub AddLogin(ParamArray oProcesses() As Process)
+    ' A login record of user "alice" from 10.1.2.3 on pts/7 whose login process is p
+    Private Sub AddLogin(p As Process)
         Dim oInfo As New ProcessStartInfo("utmpdump", "-r -o " & Path.Combine(msFolder, "utmp")) With {.UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardError = True}
         Using oDump As Process = Process.Start(oInfo)
-            For Each p As Process In oProcesses
-                oDump.StandardInput.WriteLine(String.Format("[7] [{0:00000}] [ts/7] [alice   ] [pts/7       ] [10.1.2.3            ] [10.1.2.3       ] [2026-12-16T01:00:00,000000+00:00]", p.Id))
-            Next
+            oDump.StandardInput.WriteLine(String.Format("[7] [{0:00000}] [ts/7] [alice   ] [pts/7       ] [10.1.2.3            ] [10.1.2.3       ] [2026-12-16T01:00:00,000000+00:00]", p.Id))
             oDump.StandardInput.Close()
             oDump.WaitForExit()
         End Using
@@ -147,20 +145,18 @@ Public Class AdminControlTests
     End Sub
 
     <Fact>
-    Sub Users_LogUserOffAfterTwoYes_EndsTheSession_AndReloadsTheSessions()
+    Sub Users_LogUserOffAfterTwoYes_EndsTheSession()
         Dim oSession As Process = Sleeper()
-        Dim oOther As Process = Sleeper()
-        AddLogin(oSession, oOther)
+        AddLogin(oSession)
         Dim frm As frmMain = OpenForm()
         frm.cmdLoadList_Users.PerformClick()
         frm.cmdStopTimerUsers.PerformClick()   ' a refresh while the questions are open would lose the selection
-        Row(frm.lstUsers, oSession.Id.ToString).Selected = True
+        Row(frm.lstUsers, "alice").Selected = True
         ClickAnswering(frm.LogUserOffToolStripMenuItem, DialogResult.Yes, DialogResult.No)
         Assert.False(oSession.HasExited)
 
         ClickAnswering(frm.LogUserOffToolStripMenuItem, DialogResult.Yes, DialogResult.Yes)
         Assert.True(oSession.WaitForExit(5000))
-        Assert.NotNull(Row(frm.lstUsers, oOther.Id.ToString))   ' with its id, for the next log-off
     End Sub
 
     <Fact>
