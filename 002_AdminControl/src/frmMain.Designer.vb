@@ -49,7 +49,7 @@ Partial Class frmMain
         Me.UsersList = New System.Windows.Forms.TabPage()
         Me.ToolStrip4 = New System.Windows.Forms.ToolStrip()
         Me.cmdLoadList_Users = New System.Windows.Forms.ToolStripButton()
-        Me.cmdUsers = New System.Windows.Forms.ToolStripButton()
+        Me.cmdSaveUsers = New System.Windows.Forms.ToolStripButton()
         Me.cmdLoadUsers = New System.Windows.Forms.ToolStripButton()
         Me.lblListCountUsers = New System.Windows.Forms.ToolStripLabel()
         Me.ToolStripLabel1 = New System.Windows.Forms.ToolStripLabel()
@@ -66,13 +66,13 @@ Partial Class frmMain
         Me.ProcessesList = New System.Windows.Forms.TabPage()
         Me.lstProcesses = New System.Windows.Forms.ListView()
         Me.rcProcesses = New System.Windows.Forms.ContextMenuStrip(Me.components)
-        Me.ToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
+        Me.KillSelectedProcessesToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.ToolStripSeparator1 = New System.Windows.Forms.ToolStripSeparator()
         Me.ToolStripMenuItem3 = New System.Windows.Forms.ToolStripMenuItem()
         Me.ToolStrip1 = New System.Windows.Forms.ToolStrip()
         Me.cmdRefreshProcesses = New System.Windows.Forms.ToolStripButton()
         Me.cmdSaveProcesses = New System.Windows.Forms.ToolStripButton()
-        Me.ToolStripButton1 = New System.Windows.Forms.ToolStripButton()
+        Me.cmdLoadProcesses = New System.Windows.Forms.ToolStripButton()
         Me.lblListCountProcesses = New System.Windows.Forms.ToolStripLabel()
         Me.ToolStripLabel2 = New System.Windows.Forms.ToolStripLabel()
         Me.ToolStripSeparator5 = New System.Windows.Forms.ToolStripSeparator()
@@ -277,7 +277,7 @@ Partial Class frmMain
         '
         'ToolStrip4
         '
-        Me.ToolStrip4.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.cmdLoadList_Users, Me.cmdUsers, Me.cmdLoadUsers, Me.lblListCountUsers, Me.ToolStripLabel1, Me.ToolStripSeparator3, Me.cmdStopTimerUsers, Me.cmdStartTimerUsers})
+        Me.ToolStrip4.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.cmdLoadList_Users, Me.cmdSaveUsers, Me.cmdLoadUsers, Me.lblListCountUsers, Me.ToolStripLabel1, Me.ToolStripSeparator3, Me.cmdStopTimerUsers, Me.cmdStartTimerUsers})
         Me.ToolStrip4.Location = New System.Drawing.Point(0, 0)
         Me.ToolStrip4.Name = "ToolStrip4"
         Me.ToolStrip4.Size = New System.Drawing.Size(747, 25)
@@ -292,13 +292,13 @@ Partial Class frmMain
         Me.cmdLoadList_Users.Size = New System.Drawing.Size(66, 22)
         Me.cmdLoadList_Users.Text = "Refresh"
         '
-        'cmdUsers
+        'cmdSaveUsers
         '
-        Me.cmdUsers.Image = CType(resources.GetObject("cmdUsers.Image"), System.Drawing.Image)
-        Me.cmdUsers.ImageTransparentColor = System.Drawing.Color.Magenta
-        Me.cmdUsers.Name = "cmdUsers"
-        Me.cmdUsers.Size = New System.Drawing.Size(51, 22)
-        Me.cmdUsers.Text = "Save"
+        Me.cmdSaveUsers.Image = CType(resources.GetObject("cmdSaveUsers.Image"), System.Drawing.Image)
+        Me.cmdSaveUsers.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.cmdSaveUsers.Name = "cmdSaveUsers"
+        Me.cmdSaveUsers.Size = New System.Drawing.Size(51, 22)
+        Me.cmdSaveUsers.Text = "Save"
         '
         'cmdLoadUsers
         '
@@ -415,15 +415,15 @@ Partial Class frmMain
         '
         'rcProcesses
         '
-        Me.rcProcesses.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripMenuItem1, Me.ToolStripSeparator1, Me.ToolStripMenuItem3})
-        Me.rcProcesses.Name = "rcUsers"
+        Me.rcProcesses.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.KillSelectedProcessesToolStripMenuItem, Me.ToolStripSeparator1, Me.ToolStripMenuItem3})
+        Me.rcProcesses.Name = "rcProcesses"
         Me.rcProcesses.Size = New System.Drawing.Size(192, 54)
         '
-        'ToolStripMenuItem1
+        'KillSelectedProcessesToolStripMenuItem
         '
-        Me.ToolStripMenuItem1.Name = "ToolStripMenuItem1"
-        Me.ToolStripMenuItem1.Size = New System.Drawing.Size(191, 22)
-        Me.ToolStripMenuItem1.Text = "Kill Selected Processes"
+        Me.KillSelectedProcessesToolStripMenuItem.Name = "KillSelectedProcessesToolStripMenuItem"
+        Me.KillSelectedProcessesToolStripMenuItem.Size = New System.Drawing.Size(191, 22)
+        Me.KillSelectedProcessesToolStripMenuItem.Text = "Kill Selected Processes"
         '
         'ToolStripSeparator1
         '
@@ -438,7 +438,7 @@ Partial Class frmMain
         '
         'ToolStrip1
         '
-        Me.ToolStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.cmdRefreshProcesses, Me.cmdSaveProcesses, Me.ToolStripButton1, Me.lblListCountProcesses, Me.ToolStripLabel2, Me.ToolStripSeparator5, Me.cmdStopTimerProcesses, Me.cmdStartTimerProcesses})
+        Me.ToolStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.cmdRefreshProcesses, Me.cmdSaveProcesses, Me.cmdLoadProcesses, Me.lblListCountProcesses, Me.ToolStripLabel2, Me.ToolStripSeparator5, Me.cmdStopTimerProcesses, Me.cmdStartTimerProcesses})
         Me.ToolStrip1.Location = New System.Drawing.Point(3, 3)
         Me.ToolStrip1.Name = "ToolStrip1"
         Me.ToolStrip1.Size = New System.Drawing.Size(741, 25)
@@ -461,13 +461,13 @@ Partial Class frmMain
         Me.cmdSaveProcesses.Size = New System.Drawing.Size(51, 22)
         Me.cmdSaveProcesses.Text = "Save"
         '
-        'ToolStripButton1
+        'cmdLoadProcesses
         '
-        Me.ToolStripButton1.Image = CType(resources.GetObject("ToolStripButton1.Image"), System.Drawing.Image)
-        Me.ToolStripButton1.ImageTransparentColor = System.Drawing.Color.Magenta
-        Me.ToolStripButton1.Name = "ToolStripButton1"
-        Me.ToolStripButton1.Size = New System.Drawing.Size(53, 22)
-        Me.ToolStripButton1.Text = "Load"
+        Me.cmdLoadProcesses.Image = CType(resources.GetObject("cmdLoadProcesses.Image"), System.Drawing.Image)
+        Me.cmdLoadProcesses.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.cmdLoadProcesses.Name = "cmdLoadProcesses"
+        Me.cmdLoadProcesses.Size = New System.Drawing.Size(53, 22)
+        Me.cmdLoadProcesses.Text = "Load"
         '
         'lblListCountProcesses
         '
@@ -531,7 +531,7 @@ Partial Class frmMain
         'rcServices
         '
         Me.rcServices.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.StartServiceToolStripMenuItem, Me.StopServiceToolStripMenuItem, Me.ToolStripSeparator2, Me.ToolStripMenuItem6})
-        Me.rcServices.Name = "rcUsers"
+        Me.rcServices.Name = "rcServices"
         Me.rcServices.Size = New System.Drawing.Size(136, 76)
         '
         'StartServiceToolStripMenuItem
@@ -764,10 +764,10 @@ Partial Class frmMain
     Friend WithEvents cmdRefreshServices As ToolStripButton
     Friend WithEvents cmdSaveProcesses As ToolStripButton
     Friend WithEvents cmdSaveServices As ToolStripButton
-    Friend WithEvents cmdUsers As ToolStripButton
+    Friend WithEvents cmdSaveUsers As ToolStripButton
     Friend WithEvents cmdLoadUsers As ToolStripButton
     Friend WithEvents cmdLoadServices As ToolStripButton
-    Friend WithEvents ToolStripButton1 As ToolStripButton
+    Friend WithEvents cmdLoadProcesses As ToolStripButton
     Friend WithEvents ToolStripStatusLabel1 As ToolStripStatusLabel
     Friend WithEvents lblLevel As ToolStripStatusLabel
     Friend WithEvents TimerProcesses As Timer
@@ -808,7 +808,7 @@ Partial Class frmMain
     Friend WithEvents lblAdminServices As ToolStripStatusLabel
     Friend WithEvents TimerAdminServices As Timer
     Friend WithEvents rcProcesses As ContextMenuStrip
-    Friend WithEvents ToolStripMenuItem1 As ToolStripMenuItem
+    Friend WithEvents KillSelectedProcessesToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents ToolStripSeparator1 As ToolStripSeparator
     Friend WithEvents ToolStripMenuItem3 As ToolStripMenuItem
     Friend WithEvents ToolStripSeparator3 As ToolStripSeparator

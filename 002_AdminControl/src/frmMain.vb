@@ -303,7 +303,7 @@ Public Class frmMain
     Private Sub lstUsers_ColumnClick(sender As Object, e As ColumnClickEventArgs) Handles lstUsers.ColumnClick
         SortMyListViewByColumn(lstUsers, e.Column, False)
     End Sub
-    Private Sub cmdLoadServices_Click(sender As Object, e As EventArgs) Handles cmdRefreshServices.Click
+    Private Sub cmdRefreshServices_Click(sender As Object, e As EventArgs) Handles cmdRefreshServices.Click
         LoadListServices(lstServices)
         lblListCountServices.Text = lstServices.Items.Count
         ColorServiceList(lstServices)
@@ -325,7 +325,7 @@ Public Class frmMain
         ListViewToXML(lstServices, gsServicesListPath, "Services")
 
     End Sub
-    Private Sub cmdUsers_Click(sender As Object, e As EventArgs) Handles cmdUsers.Click
+    Private Sub cmdSaveUsers_Click(sender As Object, e As EventArgs) Handles cmdSaveUsers.Click
         ListViewToXML(lstUsers, gsUsersListPath, "Users")
     End Sub
 
@@ -333,11 +333,11 @@ Public Class frmMain
         XMLToListView(lstUsers, gsUsersListPath, True, False)
         lblListCountUsers.Text = lstUsers.Items.Count
     End Sub
-    Private Sub cmdLoadServices_Click_1(sender As Object, e As EventArgs) Handles cmdLoadServices.Click
+    Private Sub cmdLoadServices_Click(sender As Object, e As EventArgs) Handles cmdLoadServices.Click
         XMLToListView(lstServices, gsServicesListPath, True, True)
         lblListCountServices.Text = lstServices.Items.Count
     End Sub
-    Private Sub ToolStripButton1_Click(sender As Object, e As EventArgs) Handles ToolStripButton1.Click
+    Private Sub cmdLoadProcesses_Click(sender As Object, e As EventArgs) Handles cmdLoadProcesses.Click
         XMLToListView(lstProcesses, gsProcessesListPath, True, True)
         lblListCountProcesses.Text = lstProcesses.Items.Count
     End Sub
@@ -648,7 +648,7 @@ Public Class frmMain
         End Try
 
     End Sub
-    Private Sub ToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles ToolStripMenuItem1.Click
+    Private Sub KillSelectedProcessesToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles KillSelectedProcessesToolStripMenuItem.Click
 
         Dim lID As Integer
 
@@ -671,7 +671,7 @@ Public Class frmMain
             End If
 
         Catch ex As Exception
-            WriteToErrorLog(msModuleName, "ToolStripMenuItem1_Click", ex.Message, Erl)
+            WriteToErrorLog(msModuleName, "KillSelectedProcessesToolStripMenuItem_Click", ex.Message, Erl)
         End Try
 
     End Sub

@@ -117,7 +117,7 @@ Public Class AdminControlTests
         Dim oRow As ListViewItem = Row(frm.lstUsers, "alice")
         Assert.Equal({"alice", "10.1.2.3", moSleepers(0).Id.ToString, "pts/7"}, oRow.SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(s) s.Text))
 
-        frm.cmdUsers.PerformClick()
+        frm.cmdSaveUsers.PerformClick()
         frm.lstUsers.Items.Clear()
         frm.cmdLoadUsers.PerformClick()
         Assert.NotNull(Row(frm.lstUsers, "alice"))
@@ -176,7 +176,7 @@ Public Class AdminControlTests
 
         frm.cmdSaveProcesses.PerformClick()
         frm.lstProcesses.Items.Clear()
-        frm.ToolStripButton1.PerformClick()
+        frm.cmdLoadProcesses.PerformClick()
         Assert.NotNull(Row(frm.lstProcesses, sId))
 
         Row(frm.lstProcesses, sId).Selected = True
@@ -185,7 +185,7 @@ Public Class AdminControlTests
         Assert.True(Row(frm.lstProcesses, sId).Selected)
         Assert.Equal(1, frm.lstProcesses.SelectedItems.Count)
 
-        ClickAnswering(frm.ToolStripMenuItem1, DialogResult.Yes)
+        ClickAnswering(frm.KillSelectedProcessesToolStripMenuItem, DialogResult.Yes)
         Assert.True(oSleeper.WaitForExit(5000))
         Assert.True(KillMyProcess(Sleeper().Id))
     End Sub
