@@ -41,7 +41,7 @@ Partial Class frmMain
         Me.cmdLoad = New System.Windows.Forms.ToolStripButton()
         Me.cmdSave = New System.Windows.Forms.ToolStripButton()
         Me.ToolStripSeparator1 = New System.Windows.Forms.ToolStripSeparator()
-        Me.ToolStripButton1 = New System.Windows.Forms.ToolStripButton()
+        Me.cmdServices = New System.Windows.Forms.ToolStripButton()
         Me.cmdInstall = New System.Windows.Forms.ToolStripButton()
         Me.cmdUnInstall = New System.Windows.Forms.ToolStripButton()
         Me.ToolStripSeparator2 = New System.Windows.Forms.ToolStripSeparator()
@@ -157,7 +157,7 @@ Partial Class frmMain
         '
         'ToolStrip1
         '
-        Me.ToolStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.cmdLoad, Me.cmdSave, Me.ToolStripSeparator1, Me.ToolStripButton1, Me.cmdInstall, Me.cmdUnInstall, Me.ToolStripSeparator2, Me.cmdStart, Me.cmdStop})
+        Me.ToolStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.cmdLoad, Me.cmdSave, Me.ToolStripSeparator1, Me.cmdServices, Me.cmdInstall, Me.cmdUnInstall, Me.ToolStripSeparator2, Me.cmdStart, Me.cmdStop})
         Me.ToolStrip1.Location = New System.Drawing.Point(0, 0)
         Me.ToolStrip1.Name = "ToolStrip1"
         Me.ToolStrip1.Size = New System.Drawing.Size(449, 25)
@@ -185,13 +185,13 @@ Partial Class frmMain
         Me.ToolStripSeparator1.Name = "ToolStripSeparator1"
         Me.ToolStripSeparator1.Size = New System.Drawing.Size(6, 25)
         '
-        'ToolStripButton1
+        'cmdServices
         '
-        Me.ToolStripButton1.Image = CType(resources.GetObject("ToolStripButton1.Image"), System.Drawing.Image)
-        Me.ToolStripButton1.ImageTransparentColor = System.Drawing.Color.Magenta
-        Me.ToolStripButton1.Name = "ToolStripButton1"
-        Me.ToolStripButton1.Size = New System.Drawing.Size(69, 22)
-        Me.ToolStripButton1.Text = "Services"
+        Me.cmdServices.Image = CType(resources.GetObject("cmdServices.Image"), System.Drawing.Image)
+        Me.cmdServices.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.cmdServices.Name = "cmdServices"
+        Me.cmdServices.Size = New System.Drawing.Size(69, 22)
+        Me.cmdServices.Text = "Services"
         '
         'cmdInstall
         '
@@ -389,7 +389,7 @@ Partial Class frmMain
     Friend WithEvents lblPasswordLabel As Label
     Friend WithEvents cmdExeToLoad As Button
     Friend WithEvents OpenFileDialog1 As OpenFileDialog
-    Friend WithEvents ToolStripButton1 As ToolStripButton
+    Friend WithEvents cmdServices As ToolStripButton
     Friend WithEvents cmdUser As Button
     Friend WithEvents ToolStripStatusLabel1 As ToolStripStatusLabel
     Friend WithEvents ToolStripStatusLabel2 As ToolStripStatusLabel

@@ -99,30 +99,30 @@ Public Class frmMain
 
             ' Runs after MyService.ini so its values win. Settings.ini only fills fields that are
             ' still empty.
-            ValidateInputs()
+            FillEmptyFieldsFromSettingsIni()
         Catch exReturn As Exception
             WriteToErrorLog(msModuleName, sModuleName, exReturn.Message, Erl)
         End Try
 
     End Sub
-    Private Sub ValidateInputs()
+    Private Sub FillEmptyFieldsFromSettingsIni()
         Dim sModuleName As String = "cmdLoad_Click"
         Try
-            Dim sSettingSTinI As String = My.Application.Info.DirectoryPath & "\Settings.ini"
+            Dim sSettingsIni As String = My.Application.Info.DirectoryPath & "\Settings.ini"
             If txtName.Text = "" Then
-                txtName.Text = ReadIni("Settings", "gsServiceControlServiceName", "", sSettingSTinI)
+                txtName.Text = ReadIni("Settings", "gsServiceControlServiceName", "", sSettingsIni)
             End If
             If txtTitle.Text = "" Then
-                txtTitle.Text = ReadIni("Settings", "gsServiceControlDisplayName", "", sSettingSTinI)
+                txtTitle.Text = ReadIni("Settings", "gsServiceControlDisplayName", "", sSettingsIni)
             End If
             If txtDescription.Text = "" Then
-                txtDescription.Text = ReadIni("Settings", "gsServiceControlDescription", "", sSettingSTinI)
+                txtDescription.Text = ReadIni("Settings", "gsServiceControlDescription", "", sSettingsIni)
             End If
             If txtUserName.Text = "" Then
-                txtUserName.Text = ReadIni("Settings", "gsServiceControlUsername", "", sSettingSTinI)
+                txtUserName.Text = ReadIni("Settings", "gsServiceControlUsername", "", sSettingsIni)
             End If
             If txtPassword.Text = "" Then
-                txtPassword.Text = DecryptString(ReadIni("Settings", "gsServiceControlUserPassword", "", sSettingSTinI))
+                txtPassword.Text = DecryptString(ReadIni("Settings", "gsServiceControlUserPassword", "", sSettingsIni))
             End If
         Catch exReturn As Exception
             WriteToErrorLog(msModuleName, sModuleName, exReturn.Message, Erl)
@@ -136,7 +136,7 @@ Public Class frmMain
     Private Sub CheckStatusOfEvbeVioServices()
         Try
             Using sc As New ServiceProcess.ServiceController(txtName.Text, My.Computer.Name)
-            lblServiceStatus.Text = ReturnServiceName(CType(sc.Status, ServiceProcess.ServiceControllerStatus))
+            lblServiceStatus.Text = ReturnServiceStatusText(CType(sc.Status, ServiceProcess.ServiceControllerStatus))
             Select Case CType(sc.Status, ServiceProcess.ServiceControllerStatus)
                 Case ServiceProcess.ServiceControllerStatus.Stopped
                     lblServiceStatus.Text = "Stopped"
@@ -144,7 +144,7 @@ Public Class frmMain
                 Case ServiceProcess.ServiceControllerStatus.Running
                     lblServiceStatus.Text = "Running"
                     lblServiceStatus.BackColor = lblService.BackColor
-                ' Keeps the text from ReturnServiceName for pending or paused states.
+                ' Keeps the text from ReturnServiceStatusText for pending or paused states.
                 Case Else
                     lblServiceStatus.Text = lblServiceStatus.Text
                     lblServiceStatus.BackColor = Color.LightPink
@@ -255,9 +255,9 @@ Public Class frmMain
             OpenFileDialog1.InitialDirectory = My.Application.Info.DirectoryPath
             If BrowseMeAFile(OpenFileDialog1, txtEXEToLoad, "*.exe", "") Then
                 'Now create the service name
-                Dim sTemp As String = OpenFileDialog1.SafeFileName.Substring(0, InStrRev(OpenFileDialog1.SafeFileName, ".") - 1)
-                txtName.Text = sTemp & "_Service"
-                txtTitle.Text = sTemp
+                Dim sProgramName As String = OpenFileDialog1.SafeFileName.Substring(0, InStrRev(OpenFileDialog1.SafeFileName, ".") - 1)
+                txtName.Text = sProgramName & "_Service"
+                txtTitle.Text = sProgramName
             End If
         Catch exReturn As Exception
             WriteToErrorLog(msModuleName, sModuleName, exReturn.Message, Erl)
@@ -265,7 +265,7 @@ Public Class frmMain
 
     End Sub
 
-    Private Sub ToolStripButton1_Click(sender As System.Object, e As System.EventArgs) Handles ToolStripButton1.Click
+    Private Sub cmdServices_Click(sender As System.Object, e As System.EventArgs) Handles cmdServices.Click
         ' Opens the Services console through mmc.exe from the system folder.
         RunMyProcess(Environment.GetFolderPath(Environment.SpecialFolder.System) & "\mmc.exe", "services.msc", False, False, "", 0)
     End Sub

@@ -8,7 +8,7 @@ Module modProgram
     Private ReadOnly mbPasswordSalt As Byte() = Text.Encoding.UTF8.GetBytes("MyService.ini")
 
     ' The state as text, "Start Pending" for StartPending
-    Function ReturnServiceName(ByVal eStatus As ServiceControllerStatus) As String
+    Function ReturnServiceStatusText(ByVal eStatus As ServiceControllerStatus) As String
         Return Text.RegularExpressions.Regex.Replace(eStatus.ToString, "(?<=[a-z])(?=[A-Z])", " ")
     End Function
 
