@@ -165,7 +165,7 @@ Public Class frmMain
                 For Each session As Cassia.ITerminalServicesSession In server.GetSessions()
                     If Not String.IsNullOrEmpty(session.UserName) Then
 
-                        lvl = lstUsers.Items.Add(session.UserName.ToString)
+                        lvl = lstUsers.Items.Add(session.UserName)
                         lvl.SubItems.Add(ReturnString(session.ClientName))
                         lvl.SubItems.Add(ReturnString(session.SessionId))
                         lvl.SubItems.Add(ReturnString(session.WindowStationName))
@@ -223,10 +223,10 @@ Public Class frmMain
                                 Else
 
                                     If sLine.Length > 2 Then
-                                        Dim sUserName As String = sLine.ToString.Substring(0, 19).Trim
-                                        Dim sSessionName As String = sLine.ToString.Substring(20, 22).Trim
-                                        Dim slID As String = sLine.ToString.Substring(41, 6).Trim
-                                        Dim sState As String = sLine.ToString.Substring(48, 8).Trim
+                                        Dim sUserName As String = sLine.Substring(0, 19).Trim
+                                        Dim sSessionName As String = sLine.Substring(20, 22).Trim
+                                        Dim slID As String = sLine.Substring(41, 6).Trim
+                                        Dim sState As String = sLine.Substring(48, 8).Trim
 
                                         If sUserName = "services" Or sSessionName = "" Then
                                             ' DoNothing
@@ -274,7 +274,6 @@ Public Class frmMain
             SetStatus("Refreshing Users List")
 
             lstUsers.Items.Clear()
-            sl = New List(Of String)
             sl = GetActiveUsers()
 
             If sl.Count > 0 Then

@@ -1,5 +1,5 @@
 Module modINI
-    Public msIniFileName As String = My.Application.Info.DirectoryPath.ToString & "\Settings.ini"
+    Public msIniFileName As String = My.Application.Info.DirectoryPath & "\Settings.ini"
 
     ''' <summary>
     ''' The W aliases with Declare Unicode pass strings as UTF-16, so names and values are not
@@ -11,9 +11,8 @@ Module modINI
 
     ' The file is msIniFileName unless one is given.
     Public Sub WriteIni(ByVal Section As String, ByVal ParamName As String, ByVal ParamVal As String, Optional ByVal iniFileName As String = "")
-        Dim lParam As Integer
         If iniFileName = "" Then iniFileName = msIniFileName
-        lParam = WritePrivateProfileString(Section, ParamName, ParamVal, iniFileName)
+        WritePrivateProfileString(Section, ParamName, ParamVal, iniFileName)
 
     End Sub
 

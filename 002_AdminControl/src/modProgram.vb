@@ -387,7 +387,6 @@ Module modProgram
     Public Function GetProcessesToKill(ByRef dt As DataTable) As Boolean
         GetProcessesToKill = False
         Dim oCommand As New OleDbCommand
-        Dim oReader As OleDbDataReader
         Try
             If ConnectToDatabase(db, "") = False Then Exit Function
 
@@ -414,7 +413,6 @@ Module modProgram
         Finally
             oCommand.Dispose()
             oCommand = Nothing
-            oReader = Nothing
         End Try
     End Function
     Public Function AddServiceToChange(ByVal sServiceName As String, ByVal DoStart As Boolean) As Boolean
@@ -470,7 +468,6 @@ Module modProgram
     Public Function GetServicesToStartOrStop(ByRef dt As DataTable) As Boolean
         GetServicesToStartOrStop = False
         Dim oCommand As New OleDbCommand
-        Dim oReader As OleDbDataReader
         Try
             If ConnectToDatabase(db, "") = False Then Exit Function
 
@@ -495,7 +492,6 @@ Module modProgram
         Finally
             oCommand.Dispose()
             oCommand = Nothing
-            oReader = Nothing
         End Try
     End Function
 

@@ -29,7 +29,7 @@ Public Class frmMain
     ''' path are ready for cmdLoad_Click.
     ''' </summary>
     Dim msModuleName As String = "frmMain"
-    Dim sPathOfMyServiceINI As String = My.Application.Info.DirectoryPath.ToString & "\MyService.ini"
+    Dim sPathOfMyServiceINI As String = My.Application.Info.DirectoryPath & "\MyService.ini"
     Dim msSourceFile As String = My.Application.Info.DirectoryPath & "\InstallUtil.blank"
 
     Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -136,8 +136,8 @@ Public Class frmMain
     Private Sub CheckStatusOfEvbeVioServices()
         Try
             Using sc As New ServiceProcess.ServiceController(txtName.Text, My.Computer.Name)
-            lblServiceStatus.Text = ReturnServiceStatusText(CType(sc.Status, ServiceProcess.ServiceControllerStatus))
-            Select Case CType(sc.Status, ServiceProcess.ServiceControllerStatus)
+            lblServiceStatus.Text = ReturnServiceStatusText(sc.Status)
+            Select Case sc.Status
                 Case ServiceProcess.ServiceControllerStatus.Stopped
                     lblServiceStatus.Text = "Stopped"
                     lblServiceStatus.BackColor = Color.LightPink
@@ -146,7 +146,6 @@ Public Class frmMain
                     lblServiceStatus.BackColor = lblService.BackColor
                 ' Keeps the text from ReturnServiceStatusText for pending or paused states.
                 Case Else
-                    lblServiceStatus.Text = lblServiceStatus.Text
                     lblServiceStatus.BackColor = Color.LightPink
 
             End Select
@@ -238,9 +237,7 @@ Public Class frmMain
             WriteIni("Settings", "sDescription", txtDescription.Text, sPathOfMyServiceINI)
             WriteIni("Settings", "ExeToLoad", txtEXEToLoad.Text, sPathOfMyServiceINI)
             ' These strings must match the "Yes" test in cmdLoad_Click.
-            Dim sYes As String = "Yes"
-            Dim sNo As String = "No"
-            WriteIni("Settings", "LogOnAsUser", If(chkLogOnAsUser.Checked, sYes, sNo), sPathOfMyServiceINI)
+            WriteIni("Settings", "LogOnAsUser", If(chkLogOnAsUser.Checked, "Yes", "No"), sPathOfMyServiceINI)
             WriteIni("Settings", "User", txtUserName.Text, sPathOfMyServiceINI)
             WriteIni("Settings", "Password", EncryptString(txtPassword.Text), sPathOfMyServiceINI)
 
