@@ -296,9 +296,9 @@ Module modProgram
                 dtProcessesToKill.Columns.Add("ProcessID")
 
                 For Each ProcessID As String In sProcessesToKill
-                    Dim driver As DataRow = dtProcessesToKill.NewRow()
-                    driver(0) = ProcessID
-                    dtProcessesToKill.Rows.Add(driver)
+                    Dim oRow As DataRow = dtProcessesToKill.NewRow()
+                    oRow(0) = ProcessID
+                    dtProcessesToKill.Rows.Add(oRow)
                 Next
                 If WriteProcessesToKill(dtProcessesToKill) Then AddProcessesToKill = True
             End If
@@ -368,10 +368,10 @@ Module modProgram
 
             oCommand = New OleDbCommand(SqlString, db)
             ' OleDb binds parameters by position, not by name, so these three values must stay in
-            ' the same order as the VALUES list. The names given here are never matched.
-            oCommand.Parameters.AddWithValue("@Sales_Total", MakeZeroIfNull(iProcessID))
-            oCommand.Parameters.AddWithValue("@Sales_Total", sProcessName)
-            oCommand.Parameters.AddWithValue("@Sales_Total", sUserName)
+            ' the same order as the VALUES list.
+            oCommand.Parameters.AddWithValue("@ProcessID", MakeZeroIfNull(iProcessID))
+            oCommand.Parameters.AddWithValue("@ProcessName", sProcessName)
+            oCommand.Parameters.AddWithValue("@UserName", sUserName)
 
             oCommand.ExecuteNonQuery()
             AddProcessToKillToDB = True
