@@ -4,7 +4,7 @@ Imports System.Windows.Forms
 Imports AdminControl
 Imports Xunit
 
-' Jobs A1-A11: AdminControl's frmMain as a user works it, at Admin level (the tests run as root),
+' AdminControl's frmMain as a user works it, at Admin level (the tests run as root),
 ' with the sc, net, taskkill and logoff stand-ins on PATH and the Cassia stand-in reading a login
 ' records file of the test's own. The lists are saved in a folder of the test's own.
 <Collection("Program folder")>

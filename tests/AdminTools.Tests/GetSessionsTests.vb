@@ -1,6 +1,6 @@
 Imports Xunit
 
-' Job G1: GetSessions prints what query.exe prints for "session", through RunMyProcessAndReturnText.
+' GetSessions prints what query.exe prints for "session", through RunMyProcessAndReturnText.
 Public Class GetSessionsTests
     <Fact>
     Sub RunMyProcessAndReturnText_ReturnsWhatTheProgramPrints_AndFalseWhenItIsMissing()

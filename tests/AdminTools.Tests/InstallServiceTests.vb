@@ -4,7 +4,7 @@ Imports System.Windows.Forms
 Imports InstallService
 Imports Xunit
 
-' Jobs I1-I8: InstallService's frmMain as a user works it, with the sc stand-in on PATH. Its files
+' InstallService's frmMain as a user works it, with the sc stand-in on PATH. Its files
 ' (MyService.ini, Settings.ini, InstallUtil.blank) lie beside InstallService.exe, here the tests' folder.
 <Collection("Program folder")>
 Public Class InstallServiceTests

@@ -3,7 +3,7 @@ Imports System.Reflection
 Imports MyService
 Imports Xunit
 
-' Jobs M1-M4: Service1 as mono-service runs it (OnStart, Timer1's ticks, OnStop), on MyService.ini.
+' Service1 as mono-service runs it (OnStart, Timer1's ticks, OnStop), on MyService.ini.
 <Collection("Program folder")>
 Public Class MyServiceTests
     Private Class TestService
