@@ -1,5 +1,3 @@
-Imports System.Windows.Forms
-
 Module modServiceControl
     Private msModuleName As String = "modServiceControl"
 
