@@ -735,8 +735,6 @@ Public Class frmMain
                     lblServiceStatus.BackColor = Color.LightCoral
             End Select
 
-            scService = Nothing
-
         Catch ex As Exception
             lblServiceStatus.BackColor = Color.LightCoral
             lblServiceStatus.Text = "Not Installed"
